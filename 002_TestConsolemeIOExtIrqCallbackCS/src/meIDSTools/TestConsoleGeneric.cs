@@ -25,10 +25,9 @@ namespace meIDSTools
         {
             // set a large enough console buffer ...
 
-            Console.BufferWidth = 120;
             // The large buffer keeps the long per-device and per-sub-device listing scrollable in
-            // the console.
-            Console.BufferHeight = 2000;
+            // the console. A terminal whose buffer cannot be set (Mono's) keeps its own.
+            try { Console.BufferWidth = 120; Console.BufferHeight = 2000; } catch (NotSupportedException) { }
 
             // Set up the error handler
 

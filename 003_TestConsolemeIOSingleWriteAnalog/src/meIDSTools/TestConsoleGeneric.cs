@@ -13,9 +13,8 @@ namespace meIDSTools
         public static int TestConsoleMEIDSProlog()
         {
             // The wide, tall buffer keeps long listings from wrapping or scrolling out of reach.
-            // Setting it can throw if the console window is larger than these values.
-            Console.BufferWidth = 120;
-            Console.BufferHeight = 2000;
+            // A terminal whose buffer cannot be set (Mono's) keeps its own.
+            try { Console.BufferWidth = 120; Console.BufferHeight = 2000; } catch (NotSupportedException) { }
 
             // This must come before any other library call so that its error handling applies to
             // all of them. The mode value goes through unchecked so it can be written in hex.

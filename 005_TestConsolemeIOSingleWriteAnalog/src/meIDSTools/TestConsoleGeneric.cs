@@ -17,8 +17,8 @@ namespace meIDSTools
         /// </summary>
         public static int TestConsoleMEIDSProlog()
         {
-            Console.BufferWidth = 120;
-            Console.BufferHeight = 2000;
+            // A terminal whose buffer cannot be set (Mono's) keeps its own.
+            try { Console.BufferWidth = 120; Console.BufferHeight = 2000; } catch (NotSupportedException) { }
 
             // Sets the library's default error handling before any other call so it applies to all
             // that follow.
