@@ -224,28 +224,25 @@ namespace meIDS_CS
 
         public static int meQueryNameDevice(int iDevice, StringBuilder pcName, int iCount)
         {
-            Device d;
-            int err = Find(iDevice, out d);
-            if (err == ME_ERRNO_SUCCESS)
-                Fill(pcName, d.Name, iCount);
-            return err;
+            return QueryText(iDevice, pcName, iCount, d => d.Name);
         }
 
         public static int meQueryDescriptionDevice(int iDevice, StringBuilder pcDescription, int iCount)
         {
-            Device d;
-            int err = Find(iDevice, out d);
-            if (err == ME_ERRNO_SUCCESS)
-                Fill(pcDescription, d.Description, iCount);
-            return err;
+            return QueryText(iDevice, pcDescription, iCount, d => d.Description);
         }
 
         public static int meQueryNameDeviceDriver(int iDevice, StringBuilder pcName, int iCount)
         {
+            return QueryText(iDevice, pcName, iCount, d => d.DriverName);
+        }
+
+        static int QueryText(int device, StringBuilder buffer, int count, Func<Device, string> text)
+        {
             Device d;
-            int err = Find(iDevice, out d);
+            int err = Find(device, out d);
             if (err == ME_ERRNO_SUCCESS)
-                Fill(pcName, d.DriverName, iCount);
+                Fill(buffer, text(d), count);
             return err;
         }
 
@@ -835,7 +832,7 @@ namespace meIDS_CS
         static void Fill(StringBuilder buffer, string text, int count)
         {
             buffer.Clear();
-            buffer.Append(text ?? "", 0, Math.Max(0, Math.Min((text ?? "").Length, count - 1)));
+            buffer.Append(text, 0, Math.Max(0, Math.Min(text.Length, count - 1)));
         }
 
         static void Log(string format, params object[] args)
