@@ -885,6 +885,7 @@ namespace meIDS_CS
             public Dictionary<int, int> FirstPhaseTicks = new Dictionary<int, int>();
             public int[] StreamChannels, StreamRanges;
             public double StreamRate;
+            // Samples delivered by an input stream, or taken into the queue of an output stream.
             public long StreamSamples;
             public bool Running;
             public Stopwatch StreamClock;
