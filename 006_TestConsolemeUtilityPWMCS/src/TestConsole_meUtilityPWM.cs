@@ -133,7 +133,7 @@ namespace TestConsole_meUtilityPWM_CS
             // Find devices, which can perform PWM
             iDevices   = 0;
 
-            for (iDevice = 0; iDevice < iLocalDevices; iDevice += 1)
+            for (iDevice = 0; (iDevice < iLocalDevices) && (iDevices < arrPWMDevice.Length); iDevice += 1)
             {
                 iErrorCode = meIDS.meQueryInfoDevice(iDevice, out iVendorId, out iDeviceId, out iSerialNo, out iBusType, out iBusNo, out iDevNo, out iFuncNo, out iPlugged);
 

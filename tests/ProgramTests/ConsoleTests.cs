@@ -168,7 +168,7 @@ namespace ProgramTests
         public void PwmStartsAndStopsOnThreeCountersAndShowsARefusedStart()
         {
             string description = Plugged + "subdevice 0x180001 0x190004 1 0\nsubdevice 0x180006 0x190003 1 0\nsubdevice 0x180006 0x190003 1 0\n"
-                + "subdevice 0x180006 0x190003 1 0\n";
+                + "subdevice 0x180006 0x190003 1 0\n" + Plugged + "subdevice 0x180001 0x190004 1 0\n";
             // Out-of-range answers (5, 0, 100) ask again; a pre-scaler of 1 is refused by the counters.
             string log;
             string text = Run.Piped("TestConsole_meUtilityPWM_CS", description, "1\n5\n2\n0\n1000\n100\n50\n2\n1\n1\n1\n50\n1\n\n", out log);
@@ -180,6 +180,7 @@ namespace ProgramTests
             Assert.Contains("PWM Started!", text);
             Assert.Contains("PWM Stopped!", text);
             Assert.Contains("****    meUtilityPWMStart - Error: 6    ****", text);
+            Assert.Contains("Program completed successfully", text);
             Assert.Equal("pwm start device 0 subdevices 1 2 3 ref 0x1C0002 prescaler 1000 duty 50% flags 0x1\npwm stop device 0 subdevice 1\n", log);
         }
     }
