@@ -101,16 +101,21 @@ namespace ProgramTests
                 + "subdevice 0x180001 0x190004 4 0\nrange 0x170001 -10 10 65535\nrange 0x170002 0 0.02 65535\n"
                 + Unplugged + "subdevice 0x180001 0x190004 2 0\nrange 0x170001 -10 10 65535\n";
             string log;
-            string text = Run.Piped("TestConsole_meIOSingleWriteAnalog_CS", description, "2\n1\n1\n5\n11\n\n\n", out log);
+            // Words and fractions at the prompts ask again, as out-of-range numbers do.
+            string text = Run.Piped("TestConsole_meIOSingleWriteAnalog_CS", description, "x\n2\n1.5\n1\n1\nabc\n5\n11\n\n\n", out log);
             Assert.Contains("2 AO sub-devices found in System\n\n1.   Device: 0  Sub-device: 0  Channels: 2  Ranges: 1\n"
                 + "2.   Device: 0  Sub-device: 1  Channels: 4  Ranges: 2\n", text);
             Assert.Contains("1.   -10.00 - 10.00   Volt\n2.   0.00 - 0.02 Ampere\n", text);
             Assert.Contains("Output 5.00 V ( 49151 ) to Device: 0  Sub-device: 1\n", text);
             Assert.Equal(1, Run.Occurrences(text, "Output 5.00 V"));
-            Assert.Equal(3, Run.Occurrences(text, "Output value V ( -10.00  - 10.00 )"));
-            Assert.Equal(2, Run.Occurrences(text, "Choose Subdevice:"));
+            Assert.Equal(4, Run.Occurrences(text, "Output value V ( -10.00  - 10.00 )"));
+            Assert.Equal(2, Run.Occurrences(text, "Channel number (0 - 3)"));
+            Assert.Equal(3, Run.Occurrences(text, "Choose Subdevice:"));
             Assert.Contains("Program completed successfully", text);
             Assert.Equal("write device 0 subdevice 1 channel 1 value 49151\n", log);
+            // With nothing to select, RETURN at the value prompt ends the program.
+            text = Run.Piped("TestConsole_meIOSingleWriteAnalog_CS", Plugged + "subdevice 0x180001 0x190004 1 0\nrange 0x170001 -10 10 65535\n", "\n", out log);
+            Assert.Contains("Program completed successfully", text);
         }
 
         [Fact]

@@ -187,8 +187,8 @@ namespace TestConsole_meIOSingleWriteAnalog_CS
 
             // Outer session loop: each pass picks a sub-device, a channel and a range, then writes
             // values until an empty line. Only an empty line at a selection prompt ends the
-            // program.
-            for (iContinue = 0; ; )
+            // program, or one at the value prompt when there is nothing to select.
+            for (iContinue = 0; 0 == iContinue; )
             {
                 //	Let user choose from subdevices; selected device-number, sub-device number, quantity of channels, quantity of ranges for each AO channel + max.digit is stored in arrSAOSubddev[sel] 
                 if (iNumberOfAnalogOutSubdev > 1)
@@ -208,10 +208,8 @@ namespace TestConsole_meIOSingleWriteAnalog_CS
                             iContinue = 1;
                             break;
                         }
-                        // Non-numeric input makes Convert throw and ends the program; out-of-range
-                        // numbers just repeat the prompt.
-                        i = Convert.ToInt32(rs);
-                        if (i >= 1 && i <= iNumberOfAnalogOutSubdev)
+                        // Non-numeric input and out-of-range numbers just repeat the prompt.
+                        if (int.TryParse(rs, out i) && i >= 1 && i <= iNumberOfAnalogOutSubdev)
                         {
                             break;
                         }
@@ -243,8 +241,7 @@ namespace TestConsole_meIOSingleWriteAnalog_CS
                             iContinue = 1;
                             break;
                         }
-                        iChannel = Convert.ToInt32(rs);
-                        if (iChannel >= 0 && iChannel < arrSAOSubddev[i].m_iNumberOfChannels)
+                        if (int.TryParse(rs, out iChannel) && iChannel >= 0 && iChannel < arrSAOSubddev[i].m_iNumberOfChannels)
                         {
                             break;
                         }
@@ -279,8 +276,7 @@ namespace TestConsole_meIOSingleWriteAnalog_CS
                             iContinue = 1;
                             break;
                         }
-                        iRange = Convert.ToInt32(rs);
-                        if (iRange >= 1 && iRange <= arrSAOSubddev[i].m_iNumberOfRanges)
+                        if (int.TryParse(rs, out iRange) && iRange >= 1 && iRange <= arrSAOSubddev[i].m_iNumberOfRanges)
                         {
                             break;
                         }
@@ -328,13 +324,14 @@ namespace TestConsole_meIOSingleWriteAnalog_CS
                     if (rs.Length == 0)
                     {
                         // An empty line leaves only the value loop; control returns to sub-device
-                        // selection, not to program exit.
+                        // selection, or ends the program when there is nothing to select.
+                        iContinue = (iNumberOfAnalogOutSubdev > 1 || arrSAOSubddev[i].m_iNumberOfChannels > 1 || arrSAOSubddev[i].m_iNumberOfRanges > 1) ? 0 : 1;
                         break;
                     }
-                    dOutputPhysical = Convert.ToDouble(rs);
-                    // Values outside the range are ignored without a message and the prompt
-                    // repeats, so the converter only sees values within the range's limits.
-                    if (dOutputPhysical >= dPhysicalMin && dPhysicalMax >= dOutputPhysical)
+                    // Values that are not numbers or lie outside the range are ignored without a
+                    // message and the prompt repeats, so the converter only sees values within the
+                    // range's limits.
+                    if (double.TryParse(rs, out dOutputPhysical) && dOutputPhysical >= dPhysicalMin && dPhysicalMax >= dOutputPhysical)
                     {
                         // Maps the physical value linearly onto 0 to iDigitalMax. For example,
                         // with -10 to 10 V and a maximum of 65535, 0 V gives about 32767.
