@@ -418,8 +418,11 @@ namespace TestConsole_meUtilityPWM_CS
                 }
 
                 System.Console.Write("Press RETURN to terminate or any other key to call:\n\n    meUtilityPWMStart( {0:D}      (iDevice)\n                       {1:D}      (iSubdevice1)\n                       {2:D}      (iSubdevice2)\n                       {3:D}      (iSubdevice3)\n                       {4}        (iRef)\n                       {5:D}      (iPrescaler)\n                       {6:D}      (iDutyCycle)\n                       {7}   );   (iFlag)\n", arrPWMDevice[iSelectedDevice].m_iDeviceIndex, arrPWMDevice[iSelectedDevice].m_arrCounterSubdevices[0], arrPWMDevice[iSelectedDevice].m_arrCounterSubdevices[1], arrPWMDevice[iSelectedDevice].m_arrCounterSubdevices[2], sRef, iLength, iDutyCycle, siREF);
-                // Any key, including RETURN, continues to the start call.
-                System.Console.ReadKey(true);
+                // RETURN ends the program; any other key continues to the start call.
+                if (System.Console.ReadKey(true).Key == ConsoleKey.Enter)
+                {
+                    break;
+                }
 
                 // The three counters are passed in the order they were found, together with the
                 // chosen clock source, pre-scaler, duty cycle and start flag.
@@ -438,11 +441,18 @@ namespace TestConsole_meUtilityPWM_CS
                     System.Console.Write("\n\nPWM Started!\n\nPress any key to call:\n\n    meUtilityPWMStop( {0:D}      (iDevice)\n                      {1:D}      (iSubdevice1)\n", arrPWMDevice[iSelectedDevice].m_iDeviceIndex, arrPWMDevice[iSelectedDevice].m_arrCounterSubdevices[0]);
                     System.Console.ReadKey(true);
 
-                    // Stop takes only the device and the first counter sub-device. Its result is
-                    // not checked, and "PWM Stopped!" is printed either way.
+                    // Stop takes only the device and the first counter sub-device. "PWM Stopped!"
+                    // is printed only when it succeeds.
                     iErrorCode = meIDS.meUtilityPWMStop(arrPWMDevice[iSelectedDevice].m_iDeviceIndex, arrPWMDevice[iSelectedDevice].m_arrCounterSubdevices[0]);
 
-                    System.Console.Write("\n\nPWM Stopped!\n\n");
+                    if (iErrorCode != meIDS.ME_ERRNO_SUCCESS)
+                    {
+                        System.Console.Write("\n\n****    meUtilityPWMStop - Error: {0:D}    ****\n\n", iErrorCode);
+                    }
+                    else
+                    {
+                        System.Console.Write("\n\nPWM Stopped!\n\n");
+                    }
                 }
             }
 

@@ -188,5 +188,28 @@ namespace ProgramTests
             Assert.Contains("Program completed successfully", text);
             Assert.Equal("pwm start device 0 subdevices 1 2 3 ref 0x1C0002 prescaler 1000 duty 50% flags 0x1\npwm stop device 0 subdevice 1\n", log);
         }
+
+        [Fact]
+        public void PwmReturnAtTheLastPromptEndsWithoutStarting()
+        {
+            string description = Plugged + "subdevice 0x180006 0x190003 1 0\nsubdevice 0x180006 0x190003 1 0\nsubdevice 0x180006 0x190003 1 0\n";
+            using (Run run = new Run("TestConsole_meUtilityPWM_CS", description, true))
+            {
+                run.WaitFor("Press any key to continue");
+                run.Send("x");
+                foreach (string[] step in new[] { new[] { "Your choice (1 - 1)", "1" }, new[] { "Your choice (1 - 4)", "2" },
+                    new[] { "pre-scaler between", "1000" }, new[] { "duty cycle between", "50" }, new[] { "Your choice (1 - 2)", "2" } })
+                {
+                    run.WaitFor(step[0]);
+                    run.Send(step[1] + "\r");
+                }
+                run.WaitFor("Press RETURN to terminate or any other key to call");
+                run.Send("\r");
+                run.WaitFor("Program completed successfully");
+                run.Send("x");
+                run.Finish();
+                Assert.Equal("", run.Log);
+            }
+        }
     }
 }
