@@ -485,7 +485,7 @@ namespace meIDS_CS
                     if (io.iValue < 0)
                         return ME_ERRNO_INVALID_VALUE;
                     timer[io.iChannel] = io.iValue;
-                    Log("write device {0} subdevice {1} channel {2} {3} ticks {4}", io.iDevice, io.iSubdevice, io.iChannel, firstPhase ? "first phase" : "total", io.iValue);
+                    Log("write device {0} subdevice {1} channel {2} {3} ticks {4} flags 0x{5:X}", io.iDevice, io.iSubdevice, io.iChannel, firstPhase ? "first phase" : "total", io.iValue, io.iFlags);
                     return ME_ERRNO_SUCCESS;
                 default:
                     return ME_ERRNO_INVALID_TYPE;

@@ -592,7 +592,7 @@ namespace Single_Write_Frequency
 			int flags = ME_IO_SINGLE_TYPE_FO_FIRSTPHASE_TIMER;
 
 			// signal start level
-			if (rBtnSynchronousOutput.Checked)
+			if (rBtnWriteModeSynchronous.Checked)
 				flags |= ME_IO_SINGLE_FLAGS_NONBLOCKING;
 			if (rBtnStartLevelLow.Checked)
 				flags |= ME_IO_SINGLE_FLAGS_FO_START_LEVEL_LOW;
@@ -611,7 +611,7 @@ namespace Single_Write_Frequency
 			int flags = 0;
 
 			// write mode 
-			if (rBtnSynchronousOutput.Checked)
+			if (rBtnWriteModeSynchronous.Checked)
 				flags |= ME_IO_SINGLE_FLAGS_NONBLOCKING;
 			// UPDATE_ONLY is set on the total write only, alongside its timer-select bit. The
 			// first-phase write that follows carries the start options.

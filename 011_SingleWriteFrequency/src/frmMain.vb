@@ -402,10 +402,10 @@ Public Class frmMain
 
     Private Function GetFoFirstPhaseTimeFlags() As Integer
         ' Every first-phase write carries 2048. Start level and start type add 128 and 256 only in
-        ' synchronous mode. In immediate mode those radio buttons are ignored.
+        ' synchronous write mode. In direct write mode those radio buttons are ignored.
         Dim flags As Integer = 2048
 
-        If rBtnSynchronousOutput.Checked = True Then
+        If rBtnWriteModeSynchronous.Checked = True Then
             flags = flags Or 16
             If rBtnStartLevelLow.Checked = True Then
                 flags = flags Or 128
@@ -418,10 +418,10 @@ Public Class frmMain
     End Function
 
     Private Function GetFoTotalTimeFlags() As Integer
-        ' In immediate mode the total-time write carries no flags. Synchronous mode adds 16, 1024
-        ' and 512.
+        ' In direct write mode the total-time write carries no flags. Synchronous write mode adds
+        ' 16, 1024 and 512.
         Dim flags As Integer = 0
-        If rBtnSynchronousOutput.Checked = True Then
+        If rBtnWriteModeSynchronous.Checked = True Then
             flags = flags Or 16
             flags = flags Or 1024 Or 512
         End If

@@ -70,7 +70,7 @@ namespace ProgramTests
             text = Click("btnWriteData");
             Assert.Contains("01 Write to Test Board,  Device: 0,  Subdevice: 0,  Channel: 1\n"
                 + string.Format("  Total time: {0} sec, frequency: 2 Hz,  Ticks: 500000\n  First phase time: {1} sec,  Ticks: 200000\n", 0.5, 0.2), text);
-            Assert.Equal("write device 0 subdevice 0 channel 1 total ticks 500000\nwrite device 0 subdevice 0 channel 1 first phase ticks 200000\n", Log);
+            Assert.Equal("write device 0 subdevice 0 channel 1 total ticks 500000 flags 0x600\nwrite device 0 subdevice 0 channel 1 first phase ticks 200000 flags 0x800\n", Log);
             text = Click("btnReadData");
             Assert.EndsWith("02 Read from Test Board,  Device: 0,  Subdevice: 0,  Channel: 1\n  Ticks total: 500000\n  Ticks first phase: 200000\n", text);
             text = Click("btnResetSubdev");
@@ -78,6 +78,10 @@ namespace ProgramTests
             Assert.EndsWith("reset device 0 subdevice 0\n", Log);
             text = Click("btnReadData");
             Assert.EndsWith("03 Read from Test Board,  Device: 0,  Subdevice: 0,  Channel: 1\n  Ticks total: 0\n  Ticks first phase: 0\n", text);
+            // The write mode, not the FO configuration, sets the non-blocking flag.
+            Get<RadioButton>("rBtnWriteModeSynchronous").Checked = true;
+            Click("btnWriteData");
+            Assert.EndsWith("total ticks 500000 flags 0x610\nwrite device 0 subdevice 0 channel 1 first phase ticks 200000 flags 0x810\n", Log);
         }
 
         [Fact]

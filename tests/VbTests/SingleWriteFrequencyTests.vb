@@ -12,13 +12,17 @@ Public Class SingleWriteFrequencyTests
             Assert.EndsWith("01 Write to Test Board,  Device: 0,  Subdevice: 2,  Channel: 1" & vbLf &
                             String.Format("  Total time: {0} sec, frequency: 2 Hz,  Ticks: 500000", 0.5) & vbLf &
                             String.Format("  First phase time: {0} sec,  Ticks: 200000", 0.2) & vbLf, driver.Click("btnWriteData"))
-            Assert.Equal("write device 0 subdevice 2 channel 1 total ticks 500000" & vbLf &
-                         "write device 0 subdevice 2 channel 1 first phase ticks 200000" & vbLf, driver.Log)
+            Assert.Equal("write device 0 subdevice 2 channel 1 total ticks 500000 flags 0x0" & vbLf &
+                         "write device 0 subdevice 2 channel 1 first phase ticks 200000 flags 0x800" & vbLf, driver.Log)
             Assert.EndsWith("02 Read from Test Board,  Device: 0,  Subdevice: 2,  Channel: 1" & vbLf & "  Ticks total: 500000" & vbLf &
                             "  Ticks first phase: 200000" & vbLf, driver.Click("btnReadData"))
             Assert.EndsWith("Reset Device 0, Subdevice 2" & vbLf, driver.Click("btnResetSubdev"))
             Assert.EndsWith("reset device 0 subdevice 2" & vbLf, driver.Log)
             Assert.EndsWith("  Ticks total: 0" & vbLf & "  Ticks first phase: 0" & vbLf, driver.Click("btnReadData"))
+            ' The write mode, not the FO configuration, sets the synchronous write flags.
+            driver.Get(Of RadioButton)("rBtnWriteModeSynchronous").Checked = True
+            driver.Click("btnWriteData")
+            Assert.EndsWith("total ticks 500000 flags 0x610" & vbLf & "write device 0 subdevice 2 channel 1 first phase ticks 200000 flags 0x810" & vbLf, driver.Log)
         End Using
     End Sub
 
