@@ -167,6 +167,21 @@ namespace ProgramTests
                 run.Finish();
                 Assert.Equal("stream start device 0 subdevice 1 rate 2000 Hz samples 20000\nstream stop device 0 subdevice 1 samples 40000\n", run.Log);
             }
+            // With a single sub-device there is no menu: the program ends after its one output.
+            using (Run run = new Run("TestConsole_meIOStreamWriteAnalog_CS", Plugged + "subdevice 0x180001 0x190002 1 0\nrange 0x170001 -10 10 65535\n", true))
+            {
+                run.WaitFor("Press any key to continue");
+                run.Send("x");
+                run.WaitFor("Press any key to start the output");
+                run.Send("x");
+                run.WaitFor("SPACE to add a new buffer");
+                run.Send(Escape);
+                run.WaitFor("Output ended");
+                run.Send("x");
+                run.WaitFor("Program completed successfully");
+                run.Send("x");
+                run.Finish();
+            }
         }
 
         [Fact]

@@ -68,7 +68,7 @@ namespace meIDSTools
                 Console.Write("Press any key to terminate\n\n");
                 Console.ReadKey(true);
 
-                // The error returns after this point leave the library open; the caller does not
+                // The error returns after this point close the library again; the caller does not
                 // close it in these cases.
                 return ((-1));
             }
@@ -86,6 +86,7 @@ namespace meIDSTools
                 Console.Write("Press any key to terminate\n\n");
                 Console.ReadKey(true);
 
+                meIDS.meClose(meIDS.ME_CLOSE_NO_FLAGS);
                 return ((-1));
             }
             
@@ -104,6 +105,7 @@ namespace meIDSTools
                 Console.Write("Press any key to terminate\n\n");
                 Console.ReadKey(true);
 
+                meIDS.meClose(meIDS.ME_CLOSE_NO_FLAGS);
                 return ((-1));
             }
             

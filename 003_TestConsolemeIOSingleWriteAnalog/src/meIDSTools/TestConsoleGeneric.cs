@@ -62,6 +62,7 @@ namespace meIDSTools
 
                 Console.Write("Press any key to terminate\n\n");
                 Console.ReadKey(true);
+                meIDS.meClose(0);
                 return -1;
             };
 
@@ -80,6 +81,7 @@ namespace meIDSTools
 
                 Console.Write("Press any key to terminate\n\n");
                 Console.ReadKey(true);
+                meIDS.meClose(0);
                 return -1;
             };
 

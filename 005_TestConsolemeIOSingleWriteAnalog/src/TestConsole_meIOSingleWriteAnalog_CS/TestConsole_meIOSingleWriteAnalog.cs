@@ -108,8 +108,8 @@ namespace TestConsole_meIOSingleWriteAnalog_CS
             Console.ReadKey(true);
             Console.Write("\n\n");
 
-            // Outer loop lets the user run one sub-device after another; it ends only on an empty
-            // choice or an error.
+            // Outer loop lets the user run one sub-device after another; it ends on an empty
+            // choice, an error, or after the one run when there is a single sub-device.
             do
             {
                 // #### Choose AO Streaming Sub-Device
@@ -126,15 +126,14 @@ namespace TestConsole_meIOSingleWriteAnalog_CS
                         Console.Write("\nYour choice (1 - {0}) (RETURN to terminate): ", devCnt);
                         oInput = Console.ReadLine();
                         Console.Write("\n\n");
-                        // An empty line ends the program; any non-empty input goes to
-                        // Convert.ToInt32, which throws on non-numeric text.
+                        // An empty line ends the program; text that is no number in the menu's
+                        // range asks again.
                         if (oInput.Length == 0)
                         {
                             stop = true;
                             break;
                         }
-                        iTmpI = Convert.ToInt32(oInput);
-                        if (1 <= iTmpI && iTmpI <= devCnt)
+                        if (int.TryParse(oInput, out iTmpI) && 1 <= iTmpI && iTmpI <= devCnt)
                             break;
                     } while (true);
 
@@ -322,7 +321,7 @@ namespace TestConsole_meIOSingleWriteAnalog_CS
                 Console.Write("Output ended\n\n");
                 Console.Write("Press any key to continue\n");
                 Console.ReadKey(true);
-            } while (true);
+            } while (devCnt > 1);
 
             meIDS.meClose(0);
 

@@ -57,7 +57,8 @@ namespace meIDSTools
                 Console.Write("****    QueryVersionMainmeIDS - Error: {0}    ****\n\n", iTmpI);
                 Console.Write("Press any key to terminate\n\n");
                 Console.ReadKey(true);
-                // Returning here leaves the driver open, since meOpen already succeeded.
+                // meOpen already succeeded, and callers do not close on -1.
+                meIDS.meClose(0);
                 return -1;
             }
 
@@ -71,6 +72,7 @@ namespace meIDSTools
                 Console.Write("****    QueryNumberDevices - Error: {0}    ****\n\n", iTmpI);
                 Console.Write("Press any key to terminate\n\n");
                 Console.ReadKey(true);
+                meIDS.meClose(0);
                 return -1;
             }
 
