@@ -182,9 +182,9 @@ Public Class frmMain
                             ret = DisplayValues(fiSubdevice, idxChannel, valueTotal, value1stPhase)
                         End If
                     End If
-                    If ret <> Constants.ME_ERRNO_SUCCESS Then
-                        DisplayErrorMessage("Error: ", ret)
-                    End If
+                End If
+                If ret <> Constants.ME_ERRNO_SUCCESS Then
+                    DisplayErrorMessage("Error: ", ret)
                 End If
             Finally
                 EnableUI(True)
@@ -234,7 +234,10 @@ Public Class frmMain
         ret = CalculateTime(fiSubdevice, value1stPhase, &HA0005, time1stPhase)
 
         If ret = Constants.ME_ERRNO_SUCCESS Then
-            CalculateTime(fiSubdevice, valueTotal, &HA0004, timeTotal)
+            ret = CalculateTime(fiSubdevice, valueTotal, &HA0004, timeTotal)
+        End If
+
+        If ret = Constants.ME_ERRNO_SUCCESS Then
             lineNumber += 1
             ' Lines are numbered from 1 and padded to two digits, so 7 shows as "07" and 100 as
             ' "100".
