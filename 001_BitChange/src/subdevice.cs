@@ -1,5 +1,3 @@
-using BitChange;
-
 namespace BitChange
 {
     class BitChSubdevice

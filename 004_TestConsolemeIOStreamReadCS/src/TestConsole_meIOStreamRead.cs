@@ -2,7 +2,6 @@ using meIDS_CS;
 using meIDS_CS.lib;
 using meIDSTools;
 using System;
-using System.ComponentModel.Design;
 
 
 namespace TestConsole_meIOStreamRead_CS

@@ -1,11 +1,10 @@
 using System;
-using System.Windows.Forms;
 
 
 
 namespace Single_Write_Frequency
 {
-    public class ComboBoxItem : Object
+    public class ComboBoxItem
     {
         String dispValue;
         int val;

@@ -1,5 +1,3 @@
-using System.Windows.Forms;
-
 namespace Single_Write_Frequency
 {
     /// <summary>

@@ -1,7 +1,6 @@
 using System;
 using meIDSTools;
 using meIDS_CS;
-using TestConsole_meIOSingleWriteAnalog_CS;
 
 namespace TestConsole_meIOSingleWriteAnalog_CS
 {
