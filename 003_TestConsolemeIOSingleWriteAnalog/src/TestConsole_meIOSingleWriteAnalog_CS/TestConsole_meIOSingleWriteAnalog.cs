@@ -38,13 +38,12 @@ namespace TestConsole_meIOSingleWriteAnalog_CS
         static void Main(string[] args)
         {
             int iNumDevs, i, j, k;
-            int iAddress;
-            int iDeviceType, iVendorId, iDeviceId, iSerialNumber;
-            int iRevisionMajor, iRevisionMinor, iNumberOfSubdevices;
+            int iVendorId, iDeviceId, iSerialNo, iBusType;
+            int iBusNo, iDevNo, iFuncNo, iPlugged;
             int iReturnCode, iNumberOfSubDevices, iNumberOfChannels;
-            int iNumberOfRanges, iSubdeviceIndex, iUnit, iDigitalMax;
-            int iDeviceIndex, iChannel, iRange;
-            int iNumberOfAnalogOutSubdev, iCount, iContinue;
+            int iNumberOfRanges, iUnit, iDigitalMax;
+            int iChannel, iRange;
+            int iNumberOfAnalogOutSubdev, iContinue;
             double dPhysicalMin, dPhysicalMax, dOutputPhysical;
             int iOutputDigital;
             string rs;
@@ -61,10 +60,10 @@ namespace TestConsole_meIOSingleWriteAnalog_CS
             iReturnCode = 0;
             for (i = 0; i < iNumDevs; i++)
             {
-                iReturnCode = meIDS.meQueryInfoDevice(i, out iAddress, out iVendorId, out iDeviceId, out iSerialNumber, out iRevisionMajor, out iRevisionMinor, out iNumberOfSubdevices, out iDeviceType);
-                // Only devices whose type equals this value are searched for output sub-devices;
-                // all others are skipped.
-                if (iDeviceType != 1769473)
+                iReturnCode = meIDS.meQueryInfoDevice(i, out iVendorId, out iDeviceId, out iSerialNo, out iBusType, out iBusNo, out iDevNo, out iFuncNo, out iPlugged);
+                // Only devices that report the plugged-in state are searched for output
+                // sub-devices; all others are skipped.
+                if (iPlugged != 1769473)
                 {
                     continue;
                 }
@@ -102,8 +101,8 @@ namespace TestConsole_meIOSingleWriteAnalog_CS
             // as the write index.
             for (iNumberOfAnalogOutSubdev = 0, i = 0; i < iNumDevs; i++)
             {
-                iReturnCode = meIDS.meQueryInfoDevice(i, out iAddress, out iVendorId, out iDeviceId, out iSerialNumber, out iRevisionMajor, out iRevisionMinor, out iNumberOfSubdevices, out iDeviceType);
-                if (iDeviceType != 1769473)
+                iReturnCode = meIDS.meQueryInfoDevice(i, out iVendorId, out iDeviceId, out iSerialNo, out iBusType, out iBusNo, out iDevNo, out iFuncNo, out iPlugged);
+                if (iPlugged != 1769473)
                 {
                     continue;
                 }

@@ -17,8 +17,8 @@ namespace meIDSTools
             try { Console.BufferWidth = 120; Console.BufferHeight = 2000; } catch (NotSupportedException) { }
 
             // This must come before any other library call so that its error handling applies to
-            // all of them. The mode value goes through unchecked so it can be written in hex.
-            meIDS.meErrorSetDefaultProc(unchecked((int)0x00020002));
+            // all of them.
+            meIDS.meErrorSetDefaultProc(0x00020002);
 
             int version;
             int error = meIDS.meQueryVersionLibrary(out version);
@@ -30,7 +30,7 @@ namespace meIDSTools
                 Console.Write("Press any key to terminate\n\n");
                 Console.ReadKey(true);
                 return -1;
-            };
+            }
 
             // The version packs four byte fields, most significant first. For example, 0x01020304
             // prints as 1.2.3.4. The same unpacking is used for the driver versions below.
@@ -52,7 +52,7 @@ namespace meIDSTools
                 Console.Write("Press any key to terminate\n\n");
                 Console.ReadKey(true);
                 return -1;
-            };
+            }
 
             error = meIDS.meQueryVersionMainDriver(out version);
             if (error != meIDS.ME_ERRNO_SUCCESS)
@@ -64,7 +64,7 @@ namespace meIDSTools
                 Console.ReadKey(true);
                 meIDS.meClose(0);
                 return -1;
-            };
+            }
 
             Console.Write("Main meIDS version: {0}.{1}.{2}.{3}\n",
                 (version >> 24) & 0xFF,
@@ -83,7 +83,7 @@ namespace meIDSTools
                 Console.ReadKey(true);
                 meIDS.meClose(0);
                 return -1;
-            };
+            }
 
             // No devices is not an error. Returning 0 keeps it apart from the -1 used for a failed
             // call, and no device queries are made.
@@ -101,28 +101,28 @@ namespace meIDSTools
             // gets the full capacity, and the text is printed before the next query fills the
             // buffer again.
             var name         = new System.Text.StringBuilder(1024);
-            int IDVendor     = 0;
-            int IDProduct    = 0;
-            int busNumber    = 0;
-            int busAddress   = 0;
-            int serialNumber = 0;
-            int flags        = 0;
-            int busFunction  = 0;
-            int status       = 0;
+            int vendorId     = 0;
+            int deviceId     = 0;
+            int serialNo     = 0;
+            int busType      = 0;
+            int busNo        = 0;
+            int devNo        = 0;
+            int funcNo       = 0;
+            int plugged      = 0;
 
             // Indices run from 0 to NumberDevices-1. A failing query for one device skips only the
             // rest of that device, so the loop still reaches the others.
             for (int i = 0; i < NumberDevices; i++)
             {
                 error = meIDS.meQueryInfoDevice (i,
-                                                 out IDVendor,
-                                                 out IDProduct,
-                                                 out busNumber,
-                                                 out busAddress,
-                                                 out serialNumber,
-                                                 out flags,
-                                                 out busFunction,
-                                                 out status);
+                                                 out vendorId,
+                                                 out deviceId,
+                                                 out serialNo,
+                                                 out busType,
+                                                 out busNo,
+                                                 out devNo,
+                                                 out funcNo,
+                                                 out plugged);
                 // From here on, a failed query waits for a key and skips to the next device
                 // instead of returning -1. Because of this, the return value counts devices found,
                 // not devices listed in full.
@@ -139,9 +139,9 @@ namespace meIDSTools
                 // Only the exact status 0x001B0001 counts as plugged in. Any other value gets the
                 // "! " prefix, which flags the device in the listing.
                 Console.Write("{0}Device: {1} - {2}\n",
-                    (status == 0x001B0001) ? "" : "! ",
+                    (plugged == 0x001B0001) ? "" : "! ",
                     i,
-                    (status == 0x001B0001) ? "Plugged in" : "NOT plugged in");
+                    (plugged == 0x001B0001) ? "Plugged in" : "NOT plugged in");
 
                 Console.Write("----------\n\n");
 
