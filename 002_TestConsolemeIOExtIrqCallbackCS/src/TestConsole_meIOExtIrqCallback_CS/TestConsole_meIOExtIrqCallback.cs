@@ -13,10 +13,10 @@ namespace TestConsole_meIOExtIrqCallback_CS
     class TestConsole_meIOExtIrqCallback
     {
         /// <summary>
-        /// Only devices that report this unique ID are scanned for sub-devices; the prolog prints
+        /// Only devices that report this plug state are scanned for sub-devices; the prolog prints
         /// every other device as "NOT plugged in".
         /// </summary>
-        private const int ME_UNIQUE_ID_MEIDS4000 = 0x1B0001;
+        private const int ME_PLUGGED_IN = 0x1B0001;
         private const int ME_TYPE_IRQ = 0x180007;
         private const int ME_SUBTYPE_IRQ_EXT = 0x190004;
 
@@ -78,16 +78,16 @@ namespace TestConsole_meIOExtIrqCallback_CS
                 {
                     int iVendorID;
                     int iDeviceID;
-                    int iVenderSubID;
-                    int iDeviceSubID;
-                    int iLocation;
-                    int iPluggedIn;
                     int iSerialNumber;
-                    int iUniqueID;               
+                    int iBusType;
+                    int iBusNumber;
+                    int iDeviceNumber;
+                    int iFunctionNumber;
+                    int iPlugged;
                     
-                    iResult = meIDS.meQueryInfoDevice(iIndex, out iVendorID, out iDeviceID, out iVenderSubID, out iDeviceSubID, out iLocation, out iPluggedIn, out iSerialNumber, out iUniqueID);
+                    iResult = meIDS.meQueryInfoDevice(iIndex, out iVendorID, out iDeviceID, out iSerialNumber, out iBusType, out iBusNumber, out iDeviceNumber, out iFunctionNumber, out iPlugged);
 
-                    if (iUniqueID == ME_UNIQUE_ID_MEIDS4000)
+                    if (iPlugged == ME_PLUGGED_IN)
                     {
                         int iNumberOfSubdevices;
 
@@ -135,16 +135,16 @@ namespace TestConsole_meIOExtIrqCallback_CS
                     {
                         int iVendorID;
                         int iDeviceID;
-                        int iVenderSubID;
-                        int iDeviceSubID;
-                        int iLocation;
-                        int iPluggedIn;
                         int iSerialNumber;
-                        int iUniqueID;
+                        int iBusType;
+                        int iBusNumber;
+                        int iDeviceNumber;
+                        int iFunctionNumber;
+                        int iPlugged;
 
-                        iResult = meIDS.meQueryInfoDevice(iIndex, out iVendorID, out iDeviceID, out iVenderSubID, out iDeviceSubID, out iLocation, out iPluggedIn, out iSerialNumber, out iUniqueID);
+                        iResult = meIDS.meQueryInfoDevice(iIndex, out iVendorID, out iDeviceID, out iSerialNumber, out iBusType, out iBusNumber, out iDeviceNumber, out iFunctionNumber, out iPlugged);
 
-                        if (iUniqueID == ME_UNIQUE_ID_MEIDS4000)
+                        if (iPlugged == ME_PLUGGED_IN)
                         {
                             int iNumberOfSubdevices;
 

@@ -15,7 +15,7 @@ namespace meIDSTools
         /// </summary>
         private const int IDS_ERRHDL_FLAGS = 0x20002;
         private const int IDS_OPEN_DEFAULT = 0;
-        private const int ME_UNIQUE_ID_MEIDS4000 = 0x1B0001;
+        private const int ME_PLUGGED_IN = 0x1B0001;
 
         /// <summary>
         /// This function writes the program start code to the console
@@ -50,7 +50,7 @@ namespace meIDSTools
 
                 // A return of -1 signals a failure. The caller treats it the same as zero devices,
                 // because it only proceeds when the count is greater than 0.
-                return ((-1));
+                return -1;
             }
 
             // The version is packed one byte per field, most significant first. For example,
@@ -70,7 +70,7 @@ namespace meIDSTools
 
                 // The error returns after this point close the library again; the caller does not
                 // close it in these cases.
-                return ((-1));
+                return -1;
             }
             
             // Query Version Number of the Main meIDS driver
@@ -87,7 +87,7 @@ namespace meIDSTools
                 Console.ReadKey(true);
 
                 meIDS.meClose(meIDS.ME_CLOSE_NO_FLAGS);
-                return ((-1));
+                return -1;
             }
             
             Console.Write("Main meIDS version: {0}.{1}.{2}.{3}\n", ((iDriverVersion >> 24) & 0xff), ((iDriverVersion >> 16) & 0xff), ((iDriverVersion >> 8) & 0xff), ((iDriverVersion) & 0xff));
@@ -106,7 +106,7 @@ namespace meIDSTools
                 Console.ReadKey(true);
 
                 meIDS.meClose(meIDS.ME_CLOSE_NO_FLAGS);
-                return ((-1));
+                return -1;
             }
             
             if (iNumberOfDevices == 0)
@@ -132,16 +132,16 @@ namespace meIDSTools
             for (int iDevice = 0; iDevice < iNumberOfDevices; iDevice++)
             {
                int iNumberOfSubdevices;
-               int iDeviceLocation;
+               int iBusNumber;
                int iVendorID;
                int iDeviceID;
-               int iVenderSubID;
-               int iDeviceSubID;
-               int iPluggedIn;
                int iSerialNumber;
-               int iUniqueID;
+               int iBusType;
+               int iDeviceNumber;
+               int iFunctionNumber;
+               int iPlugged;
 
-               iResult = meIDS.meQueryInfoDevice(iDevice, out iVendorID, out iDeviceID, out iVenderSubID, out iDeviceSubID, out iDeviceLocation, out iPluggedIn, out iSerialNumber, out iUniqueID);
+               iResult = meIDS.meQueryInfoDevice(iDevice, out iVendorID, out iDeviceID, out iSerialNumber, out iBusType, out iBusNumber, out iDeviceNumber, out iFunctionNumber, out iPlugged);
 
                // A failed query for one device is reported and then skipped, and the loop goes on
                // to the next device. The device still counts toward the returned total.
@@ -154,9 +154,9 @@ namespace meIDSTools
                }
                else
                {                   
-                   // Devices whose unique ID does not match are flagged with "! " and reported as
-                   // "NOT plugged in". The flag comes from the ID, not from the iPluggedIn value.
-                   Console.Write("{0}Device: {1} - {2}\n----------\n\n", ((iUniqueID == ME_UNIQUE_ID_MEIDS4000)? "" : "! "), iDevice, ((iUniqueID == ME_UNIQUE_ID_MEIDS4000) ? "Plugged in" : "NOT plugged in"));
+                   // Devices that are not plugged in are flagged with "! " and reported as
+                   // "NOT plugged in".
+                   Console.Write("{0}Device: {1} - {2}\n----------\n\n", ((iPlugged == ME_PLUGGED_IN)? "" : "! "), iDevice, ((iPlugged == ME_PLUGGED_IN) ? "Plugged in" : "NOT plugged in"));
 
                    iResult = meIDS.meQueryNameDevice(iDevice, sbName, sbName.Capacity);
 
@@ -273,7 +273,7 @@ namespace meIDSTools
             }
 
             // The total number of devices is returned, including ones whose queries failed or
-            // whose ID did not match. Callers must filter by unique ID themselves.
+            // that are not plugged in. Callers must filter by plug state themselves.
             return (iNumberOfDevices);
         }
     }
