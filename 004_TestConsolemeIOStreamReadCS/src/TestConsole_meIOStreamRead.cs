@@ -29,12 +29,12 @@ namespace TestConsole_meIOStreamRead_CS
             int deviceNumber = -1;
             int deviceVendorID;
             int deviceProductID;
-            int deviceSerialNoLow;
-            int deviceSerialNoHigh;
+            int deviceSerialNo;
             int deviceBusType;
             int deviceBusNo;
-            int deviceBusSlotNo;
-            int deviceDriverType;
+            int deviceBusDevNo;
+            int deviceBusFuncNo;
+            int devicePlugged;
             int streamSubdev = -1;
 
             double dblPhysMax;
@@ -52,11 +52,11 @@ namespace TestConsole_meIOStreamRead_CS
             {
                 for (deviceIndex = 0; deviceIndex < iNumDevs; deviceIndex++)
                 {
-                    err = meIDS.meQueryInfoDevice(deviceIndex, out deviceVendorID, out deviceProductID, out deviceSerialNoLow, out deviceSerialNoHigh, out deviceBusType, out deviceBusNo, out deviceBusSlotNo, out deviceDriverType);
-                    // Only devices whose driver type equals ME_DRIVER_TYPE_INITIAL are probed; the
+                    err = meIDS.meQueryInfoDevice(deviceIndex, out deviceVendorID, out deviceProductID, out deviceSerialNo, out deviceBusType, out deviceBusNo, out deviceBusDevNo, out deviceBusFuncNo, out devicePlugged);
+                    // Only devices whose plug state equals ME_DRIVER_TYPE_INITIAL are probed; the
                     // first one that reports a simultaneous-AI streaming subdevice wins and the
                     // scan stops.
-                    if (deviceDriverType == (int)meIDS_CS.meiDrvrType.ME_DRIVER_TYPE_INITIAL)
+                    if (devicePlugged == (int)meIDS_CS.meiDrvrType.ME_DRIVER_TYPE_INITIAL)
                     {
                         // this is a device we can use - query for AI-Streaming sub-devices
                         err = meIDS.meQuerySubdeviceByType(deviceIndex,
