@@ -20,33 +20,33 @@ namespace TestConsole_meIOSingleWriteAnalog_CS
             String oInput;
             int iTmpI, iTmpI2;
             int iPlugged;
-            double dTmpD;
+            double dRequiredFrequency;
             double dFrequency;
             int iActualFrequencyLow, iActualFrequencyHigh;
             meIDS.meIOStreamConfig_t[] oIOStreamConfig = new meIDS.meIOStreamConfig_t[1];
             meIDS.meIOStreamTrigger_t oIOStreamTrigger = new meIDS.meIOStreamTrigger_t();
-            double minData, maxData;
-            int iRange, data;
+            double dPhysMin, dPhysMax;
+            int iUnit, iMaxData;
             int[] oAnalogData = new int[20000];
             int iDataIdx;
-            int oBufferLength;
+            int iBufferLength;
             meIDS.meIOStreamStart_t[] pioStreamStartSingle = new meIDS.meIOStreamStart_t[1];
             bool goLow = false;
             bool stop = false;
             ConsoleKeyInfo keyInfo;
             meIDS.meIOStreamStop_t[] pioStreamStopSingle = new meIDS.meIOStreamStop_t[1];
 
-            int return_value = TestConsoleGeneric.TestConsoleMEIDSProlog();
+            int iNumDevs = TestConsoleGeneric.TestConsoleMEIDSProlog();
 
             // #### No device found
-            if (return_value <= 0)
+            if (iNumDevs <= 0)
                 return;
 
             devCnt = 0;
             iTmpI = 0;
             // Counting pass: the same plugged-in and sub-device-type filters are applied in the
             // fill pass below, so the two loops must stay identical or the array is sized wrong.
-            for (iDevIdx = 0; iDevIdx < return_value; iDevIdx++)
+            for (iDevIdx = 0; iDevIdx < iNumDevs; iDevIdx++)
             {
                 iTmpI = meIDS.meQueryInfoDevice(iDevIdx, out iTmpI2, out iTmpI2, out iTmpI2, out iTmpI2, out iTmpI2, out iTmpI2, out iTmpI2, out iPlugged);
                 // Only devices reporting this plugged state are searched; the prolog prints the
@@ -80,7 +80,7 @@ namespace TestConsole_meIOSingleWriteAnalog_CS
             devCnt = 0;
             // Fill pass, mirroring the counting loop exactly so every slot counted above gets
             // written once.
-            for (iDevIdx = 0; iDevIdx < return_value; iDevIdx++)
+            for (iDevIdx = 0; iDevIdx < iNumDevs; iDevIdx++)
             {
                 iTmpI = meIDS.meQueryInfoDevice(iDevIdx, out iTmpI2, out iTmpI2, out iTmpI2, out iTmpI2, out iTmpI2, out iTmpI2, out iTmpI2, out iPlugged);
                 if (iPlugged != 1769473)
@@ -148,8 +148,8 @@ namespace TestConsole_meIOSingleWriteAnalog_CS
                     break;
 
                 // #### Configure streaming output
-                dTmpD = 2000.0;
-                dFrequency = dTmpD;
+                dRequiredFrequency = 2000.0;
+                dFrequency = dRequiredFrequency;
                 iActualFrequencyLow = 0;
                 iActualFrequencyHigh = 0;
                 // dFrequency goes in as the request and comes back as the rate the hardware can
@@ -166,7 +166,7 @@ namespace TestConsole_meIOSingleWriteAnalog_CS
                 }
 
                 Console.Write("meIOStreamFrequencyToTicks - Required Freq: {0:F2} Achieved Freq: {1:F2} Ticks low: {2} Ticks high: {3}\n\n",
-                    dTmpD, dFrequency, iActualFrequencyLow, iActualFrequencyHigh);
+                    dRequiredFrequency, dFrequency, iActualFrequencyLow, iActualFrequencyHigh);
 
                 oIOStreamConfig[0] = new meIDS.meIOStreamConfig_t();
                 oIOStreamConfig[0].iChannel = 0;
@@ -197,7 +197,7 @@ namespace TestConsole_meIOSingleWriteAnalog_CS
 
 
                 // #### get range 0 information
-                iTmpI2 = meIDS.meQueryRangeInfo(apStreamingSubdevices[iTmpI].m_iDeviceIndex, apStreamingSubdevices[iTmpI].m_iSubdeviceIndex, 0, out iRange, out minData, out maxData, out data);
+                iTmpI2 = meIDS.meQueryRangeInfo(apStreamingSubdevices[iTmpI].m_iDeviceIndex, apStreamingSubdevices[iTmpI].m_iSubdeviceIndex, 0, out iUnit, out dPhysMin, out dPhysMax, out iMaxData);
                 if (iTmpI2 != meIDS.ME_ERRNO_SUCCESS)
                 {
                     Console.Write("****    meQueryRangeInfo - Error: {0}    ****\n\n", iTmpI2);
@@ -210,16 +210,16 @@ namespace TestConsole_meIOSingleWriteAnalog_CS
                 // #### fill buffer
                 for (iDataIdx = 0; iDataIdx < 20000; iDataIdx++)
                 {
-                    // Rising ramp from 0 towards data over 20000 samples, e.g. with data 65535
-                    // sample 10000 is 32767; at 2 kHz the buffer lasts 10 seconds.
-                    oAnalogData[iDataIdx] = (iDataIdx * data) / 20000;
+                    // Rising ramp from 0 towards iMaxData over 20000 samples, e.g. with iMaxData
+                    // 65535 sample 10000 is 32767; at 2 kHz the buffer lasts 10 seconds.
+                    oAnalogData[iDataIdx] = (iDataIdx * iMaxData) / 20000;
                 }
 
                 // Passed by ref; the driver may overwrite it, so it is reset before every write.
-                oBufferLength = 20000;
+                iBufferLength = 20000;
                 // This write preloads the buffer before the stream starts; later writes during
                 // output use a different write mode.
-                iTmpI2 = meIDS.meIOStreamWrite(apStreamingSubdevices[iTmpI].m_iDeviceIndex, apStreamingSubdevices[iTmpI].m_iSubdeviceIndex, 1114115, ref oAnalogData[0], ref oBufferLength, meIDS.ME_IO_STREAM_WRITE_NO_FLAGS);
+                iTmpI2 = meIDS.meIOStreamWrite(apStreamingSubdevices[iTmpI].m_iDeviceIndex, apStreamingSubdevices[iTmpI].m_iSubdeviceIndex, 1114115, ref oAnalogData[0], ref iBufferLength, meIDS.ME_IO_STREAM_WRITE_NO_FLAGS);
 
                 if (iTmpI2 != meIDS.ME_ERRNO_SUCCESS)
                 {
@@ -279,19 +279,19 @@ namespace TestConsole_meIOSingleWriteAnalog_CS
                             if (goLow)
                             {
                                 for (iDataIdx = 0; iDataIdx < 20000; iDataIdx++)
-                                    oAnalogData[iDataIdx] = (iDataIdx * data) / 20000;
+                                    oAnalogData[iDataIdx] = (iDataIdx * iMaxData) / 20000;
                                 goLow = false;
                             }
                             else
                             {
                                 for (iDataIdx = 0; iDataIdx < 20000; iDataIdx++)
-                                    oAnalogData[iDataIdx] = ((20000 - iDataIdx) * data) / 20000;
+                                    oAnalogData[iDataIdx] = ((20000 - iDataIdx) * iMaxData) / 20000;
                                 goLow = true;
                             }
-                            oBufferLength = 20000;
+                            iBufferLength = 20000;
                             // The result of this append is not checked, so a failed write only
                             // shows as a missing ramp.
-                            iTmpI2 = meIDS.meIOStreamWrite(apStreamingSubdevices[iTmpI].m_iDeviceIndex, apStreamingSubdevices[iTmpI].m_iSubdeviceIndex, 1114113, ref oAnalogData[0], ref oBufferLength, meIDS.ME_IO_STREAM_WRITE_NO_FLAGS);
+                            iTmpI2 = meIDS.meIOStreamWrite(apStreamingSubdevices[iTmpI].m_iDeviceIndex, apStreamingSubdevices[iTmpI].m_iSubdeviceIndex, 1114113, ref oAnalogData[0], ref iBufferLength, meIDS.ME_IO_STREAM_WRITE_NO_FLAGS);
                             break;
                         }
                     } while (true);

@@ -94,12 +94,12 @@ namespace meIDSTools
             int iDevIdx;
             for (iDevIdx = 0; iDevIdx < iDevCount; iDevIdx++)
             {
-                int iDevType, iBus, iSlot, iFunction;
-                int iVendorId, iDeviceId;
-                int iInterface;
+                int iVendorId, iDeviceId, iSerialNo, iBusType;
+                int iBusNo, iDevNo;
+                int iFuncNo;
                 int iPlugged;
 
-                iTmpI = meIDS.meQueryInfoDevice(iDevIdx, out iDevType, out iBus, out iSlot, out iFunction, out iVendorId, out iDeviceId, out iInterface,
+                iTmpI = meIDS.meQueryInfoDevice(iDevIdx, out iVendorId, out iDeviceId, out iSerialNo, out iBusType, out iBusNo, out iDevNo, out iFuncNo,
                     out iPlugged);
 
                 if (iTmpI != meIDS.ME_ERRNO_SUCCESS)
