@@ -23,9 +23,9 @@ namespace TestConsole_meUtilityPWM_CS
             int iLocalDevices;
             int iDevices;
             int iSubdevices;
-            int iTemp;
+            int iNumberOfSubdevices;
             int iErrorCode;
-            int iSubtype;
+            int iSubdevice;
             int iVendorId;
             int iDeviceId;
             int iSerialNo;
@@ -43,10 +43,10 @@ namespace TestConsole_meUtilityPWM_CS
             string sRef;
             int iSelectedDevice;
             int iChoice;
-            int iLength;
+            int iPrescaler;
             int iDutyCycle;
-            int iiREF;
-            string siREF;
+            int iFlags;
+            string sFlags;
 
             iLocalDevices = meIDSTools.TestConsoleGeneric.TestConsoleMEIDSProlog();
             if (iLocalDevices <= 0)
@@ -68,20 +68,18 @@ namespace TestConsole_meUtilityPWM_CS
                 if (iPlugged == PLUGGED_IN)
                 {
                     iSubdevices = 0;
-                    iSubtype = 0;
+                    iSubdevice = 0;
 
-                    // iTemp receives the number of sub-devices on this device and bounds the
-                    // search below.
-                    iErrorCode = meIDS.meQueryNumberSubdevices(iDevice, out iTemp);
+                    iErrorCode = meIDS.meQueryNumberSubdevices(iDevice, out iNumberOfSubdevices);
 
-                    // The search resumes from iSubtype each time. For example, if a counter is
+                    // The search resumes from iSubdevice each time. For example, if a counter is
                     // found at index 2, the next search starts at 3. A device counts only once
                     // three matches are found before the search fails or runs past the last
                     // sub-device.
                     for (;  ;)
                     {
                         // Search for all three 8254 counter sub-devices of the device
-                        iErrorCode = meIDS.meQuerySubdeviceByType(iDevice, iSubtype, meIDS.ME_TYPE_CTR, SUBTYPE_CTR_8254, out iSubtype);
+                        iErrorCode = meIDS.meQuerySubdeviceByType(iDevice, iSubdevice, meIDS.ME_TYPE_CTR, SUBTYPE_CTR_8254, out iSubdevice);
                         if (iErrorCode != meIDS.ME_ERRNO_SUCCESS)
                         {
                             break;
@@ -98,7 +96,7 @@ namespace TestConsole_meUtilityPWM_CS
 
                         // Step past the match just found so the next query does not return it
                         // again.
-                        if ((++iSubtype) >= iTemp)
+                        if ((++iSubdevice) >= iNumberOfSubdevices)
                         {
                             break;
                         }
@@ -146,14 +144,14 @@ namespace TestConsole_meUtilityPWM_CS
                     arrPWMDevice[iDevices].m_iDeviceIndex               = iDevice;
                     arrPWMDevice[iDevices].m_iNumberOfCounterSubdevices = 0;
 
-                    iSubtype = 0;
+                    iSubdevice = 0;
 
                     iErrorCode = meIDS.meQueryNumberSubdevices(iDevice, out iSubdevices);
 
                     for (;  ;)
                     {
                         // Search for all three 8254 counter sub-devices of the device
-                        iErrorCode = meIDS.meQuerySubdeviceByType(iDevice, iSubtype, meIDS.ME_TYPE_CTR, SUBTYPE_CTR_8254, out iSubtype);
+                        iErrorCode = meIDS.meQuerySubdeviceByType(iDevice, iSubdevice, meIDS.ME_TYPE_CTR, SUBTYPE_CTR_8254, out iSubdevice);
                         if (iErrorCode != meIDS.ME_ERRNO_SUCCESS)
                         {
                             // Search for counter sub-device failed, or not all counter sub-devices exist
@@ -162,7 +160,7 @@ namespace TestConsole_meUtilityPWM_CS
 
                         // The running counter count doubles as the write position, so indexes land
                         // in slots 0, 1 and 2 in the order found.
-                        arrPWMDevice[iDevices].m_arrCounterSubdevices[arrPWMDevice[iDevices].m_iNumberOfCounterSubdevices] = iSubtype;
+                        arrPWMDevice[iDevices].m_arrCounterSubdevices[arrPWMDevice[iDevices].m_iNumberOfCounterSubdevices] = iSubdevice;
 
                         // Only a device with all three counters advances iDevices and keeps its
                         // slot.
@@ -174,7 +172,7 @@ namespace TestConsole_meUtilityPWM_CS
                             break;
                         }
 
-                        if ((++iSubtype) >= iSubdevices)
+                        if ((++iSubdevice) >= iSubdevices)
                         {
                             // No more sub-devices on device
                             break;
@@ -315,7 +313,7 @@ namespace TestConsole_meUtilityPWM_CS
 
                 // The starting value is overwritten by the parse, so only an input between 1 and
                 // 65534 ends the loop.
-                iLength = 1;
+                iPrescaler = 1;
 
                 for (;  ;)
                 {
@@ -329,9 +327,9 @@ namespace TestConsole_meUtilityPWM_CS
                         break;
                     }
 
-                    int.TryParse(sInput, out iLength);
+                    int.TryParse(sInput, out iPrescaler);
 
-                    if ((iLength >= 1) && (iLength <= 65534))
+                    if ((iPrescaler >= 1) && (iPrescaler <= 65534))
                     {
                         break;
                     }
@@ -370,8 +368,8 @@ namespace TestConsole_meUtilityPWM_CS
                     break;
                 }
 
-                iiREF    = 0;
-                siREF    = "";
+                iFlags   = 0;
+                sFlags   = "";
                 // iChoice is reused from the clock-source prompt, so it is cleared before asking
                 // for the start flag.
                 iChoice  = 0;
@@ -408,16 +406,16 @@ namespace TestConsole_meUtilityPWM_CS
                 // ME_PWM_START_CONNECT_INTERNAL.
                 if (iChoice == 1)
                 {
-                    iiREF = meIDS.ME_PWM_START_NO_FLAGS;
-                    siREF = "ME_PWM_START_NO_FLAGS";
+                    iFlags = meIDS.ME_PWM_START_NO_FLAGS;
+                    sFlags = "ME_PWM_START_NO_FLAGS";
                 }
                 else
                 {
-                    iiREF = meIDS.ME_PWM_START_CONNECT_INTERNAL;
-                    siREF = "ME_PWM_START_CONNECT_INTERNAL";
+                    iFlags = meIDS.ME_PWM_START_CONNECT_INTERNAL;
+                    sFlags = "ME_PWM_START_CONNECT_INTERNAL";
                 }
 
-                System.Console.Write("Press RETURN to terminate or any other key to call:\n\n    meUtilityPWMStart( {0:D}      (iDevice)\n                       {1:D}      (iSubdevice1)\n                       {2:D}      (iSubdevice2)\n                       {3:D}      (iSubdevice3)\n                       {4}        (iRef)\n                       {5:D}      (iPrescaler)\n                       {6:D}      (iDutyCycle)\n                       {7}   );   (iFlag)\n", arrPWMDevice[iSelectedDevice].m_iDeviceIndex, arrPWMDevice[iSelectedDevice].m_arrCounterSubdevices[0], arrPWMDevice[iSelectedDevice].m_arrCounterSubdevices[1], arrPWMDevice[iSelectedDevice].m_arrCounterSubdevices[2], sRef, iLength, iDutyCycle, siREF);
+                System.Console.Write("Press RETURN to terminate or any other key to call:\n\n    meUtilityPWMStart( {0:D}      (iDevice)\n                       {1:D}      (iSubdevice1)\n                       {2:D}      (iSubdevice2)\n                       {3:D}      (iSubdevice3)\n                       {4}        (iRef)\n                       {5:D}      (iPrescaler)\n                       {6:D}      (iDutyCycle)\n                       {7}   );   (iFlag)\n", arrPWMDevice[iSelectedDevice].m_iDeviceIndex, arrPWMDevice[iSelectedDevice].m_arrCounterSubdevices[0], arrPWMDevice[iSelectedDevice].m_arrCounterSubdevices[1], arrPWMDevice[iSelectedDevice].m_arrCounterSubdevices[2], sRef, iPrescaler, iDutyCycle, sFlags);
                 // RETURN ends the program; any other key continues to the start call.
                 if (System.Console.ReadKey(true).Key == ConsoleKey.Enter)
                 {
@@ -426,7 +424,7 @@ namespace TestConsole_meUtilityPWM_CS
 
                 // The three counters are passed in the order they were found, together with the
                 // chosen clock source, pre-scaler, duty cycle and start flag.
-                iErrorCode = meIDS.meUtilityPWMStart(arrPWMDevice[iSelectedDevice].m_iDeviceIndex, arrPWMDevice[iSelectedDevice].m_arrCounterSubdevices[0], arrPWMDevice[iSelectedDevice].m_arrCounterSubdevices[1], arrPWMDevice[iSelectedDevice].m_arrCounterSubdevices[2], iRef, iLength, iDutyCycle, iiREF);
+                iErrorCode = meIDS.meUtilityPWMStart(arrPWMDevice[iSelectedDevice].m_iDeviceIndex, arrPWMDevice[iSelectedDevice].m_arrCounterSubdevices[0], arrPWMDevice[iSelectedDevice].m_arrCounterSubdevices[1], arrPWMDevice[iSelectedDevice].m_arrCounterSubdevices[2], iRef, iPrescaler, iDutyCycle, iFlags);
                 // After a failed start, no stop call is made and the loop returns to device
                 // selection.
                 if (iErrorCode != meIDS.ME_ERRNO_SUCCESS)
