@@ -236,11 +236,11 @@ Public Class frmMain
     Dim physicalMin As Double
     Dim physicalMax As Double
     Dim errorValue As Integer
-    Dim resolution As Integer
+    Dim unit As Integer
     '
-    errorValue = meIDS.meQueryRangeInfo(aiSubdev.deviceIndex, aiSubdev.subdevIndex, idxRange, resolution, physicalMin, physicalMax, digitalMax)
+    errorValue = meIDS.meQueryRangeInfo(aiSubdev.deviceIndex, aiSubdev.subdevIndex, idxRange, unit, physicalMin, physicalMax, digitalMax)
     If (errorValue = 0) Then
-      aiSubdev.AddRange(resolution, digitalMax, physicalMin, physicalMax)
+      aiSubdev.AddRange(unit, digitalMax, physicalMin, physicalMax)
     End If
   End Sub
 
@@ -536,16 +536,16 @@ Public Class frmMain
   ''' <returns></returns>
   ''' <remarks></remarks>
   Private Function GetDevicePlugged(ByVal idxDevice As Integer, ByRef plugged As Integer) As Integer
-    Dim numSubdevices As Integer
-    Dim serialNumber As Integer
+    Dim busType As Integer
     Dim vendorID As Integer
     Dim productID As Integer
-    Dim revision As Integer
+    Dim serialNumber As Integer
+    Dim devNo As Integer
     Dim errorValue As Integer
-    Dim productName As Integer
-    Dim extraInfo As Integer
+    Dim busNo As Integer
+    Dim funcNo As Integer
     '
-    errorValue = meIDS.meQueryInfoDevice(idxDevice, serialNumber, vendorID, productID, numSubdevices, productName, revision, extraInfo, plugged)
+    errorValue = meIDS.meQueryInfoDevice(idxDevice, vendorID, productID, serialNumber, busType, busNo, devNo, funcNo, plugged)
     Return errorValue
   End Function
 
