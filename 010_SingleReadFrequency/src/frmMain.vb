@@ -193,13 +193,13 @@ Public Class frmMain
     End Sub
 
     Private Function ConfigureSubdeviceForInput(fiSubdevice As FiSubdevice, idxChannel As Integer) As Integer
-        Dim config As Integer
+        Dim ret As Integer
 
-        config = meIDS.meIOSingleConfig(fiSubdevice.deviceIndex, fiSubdevice.subdevIndex, idxChannel, _
+        ret = meIDS.meIOSingleConfig(fiSubdevice.deviceIndex, fiSubdevice.subdevIndex, idxChannel, _
                 &H1E0001, 0, &H70001, _
                 0, 0, 0)
 
-        Return config
+        Return ret
     End Function
 
     Private Function ReadSingleValue(fiSubdevice As FiSubdevice, idxChannel As Integer, timeout As Integer, flags As Integer, ByRef value As Integer) As Integer
