@@ -631,11 +631,11 @@ namespace Single_Write_Frequency
 		/// ***************************************************************************
 		private int ConvertTimeToTicks(FoSubdevice foSubdevice, int timer, ref double secondsAchived, out int ticks)
 		{
-			int supposedTicks;
+			int ticksHigh;
 			// The driver fills ticks and may rewrite secondsAchived to the value those ticks
-			// produce. supposedTicks is discarded.
+			// produce. ticksHigh is discarded.
 			int errCode = meIDS_CS.meIDS.meIOSingleTimeToTicks(foSubdevice.deviceIndex, foSubdevice.subdevIndex, 
-				timer, ref secondsAchived, out ticks, out supposedTicks, 0);
+				timer, ref secondsAchived, out ticks, out ticksHigh, 0);
 			return errCode;
 		}
 
@@ -819,17 +819,17 @@ namespace Single_Write_Frequency
 		/// ***************************************************************************
 		int GetDevicePlugged(int idxDevice, out int plugged)
 		{
-			int size;
-			int safeConfigurationType;
-			int version;
-			int major;
-			int minor;
-			int patch;
-			int dType;
+			int vendorId;
+			int deviceId;
+			int serialNo;
+			int busType;
+			int busNo;
+			int devNo;
+			int funcNo;
 			// Only plugged is used. The other out values are required by the call's signature and
 			// are discarded.
-			int errCode = meIDS_CS.meIDS.meQueryInfoDevice(idxDevice, out size, out safeConfigurationType, out version,
-                out major, out minor, out patch, out dType, out plugged);
+			int errCode = meIDS_CS.meIDS.meQueryInfoDevice(idxDevice, out vendorId, out deviceId, out serialNo,
+                out busType, out busNo, out devNo, out funcNo, out plugged);
 			return errCode;
 		}
 
@@ -1396,4 +1396,4 @@ namespace Single_Write_Frequency
 
 		#endregion // Designer
 	} // end class
-} // names
+} // namespace

@@ -56,17 +56,17 @@ Public Class frmMain
     End Sub
 
     Private Sub GetFoSubdevices(ByVal numDevices As Integer)
-        Dim subdevType As Integer
+        Dim plugged As Integer
         Dim err As Integer
         ' Subdevices are queried only after a successful open with at least one device. The
         ' display step below still runs and reports when none were found.
         If openErrSuccess = 0 AndAlso numDevices > 0 Then
             textBoxInfo.AppendText("Retrieving subdevices of type ME_TYPE_FO (Frequency-Out)..." + Environment.NewLine)
             For idxDevice As Integer = 0 To numDevices - 1
-                err = GetDevicePlugged(idxDevice, subdevType)
+                err = GetDevicePlugged(idxDevice, plugged)
                 ' Only devices whose query succeeds and reports &H1B0001 are searched for FO
                 ' subdevices. A failed query is also logged as "not plugged in".
-                If err = 0 AndAlso subdevType = &H1B0001 Then
+                If err = 0 AndAlso plugged = &H1B0001 Then
                     ' &H180009 is the type that GetSubDevTypeName names ME_TYPE_FO.
                     GetSubdevicesByType(idxDevice, &H180009)
                 Else
@@ -82,7 +82,7 @@ Public Class frmMain
         Dim numOfSubdev As Integer
 
         Dim idxSubdev As Integer
-        Dim totalSubdev As Integer
+        Dim idxFound As Integer
 
         err = meIDS.meQueryNumberSubdevices(idxDevice, numOfSubdev)
 
@@ -95,13 +95,13 @@ Public Class frmMain
 
             idxSubdev = 0
             While idxSubdev < numOfSubdev
-                err = meIDS.meQuerySubdeviceByType(idxDevice, idxSubdev, subdeviceType, &H190004, totalSubdev)
+                err = meIDS.meQuerySubdeviceByType(idxDevice, idxSubdev, subdeviceType, &H190004, idxFound)
                 If err = 0 Then
-                    AddFoSubdevice(deviceName.ToString(), idxDevice, totalSubdev, subdeviceType)
-                    ' The matching subdevice index comes back in totalSubdev. Restarting one past
+                    AddFoSubdevice(deviceName.ToString(), idxDevice, idxFound, subdeviceType)
+                    ' The matching subdevice index comes back in idxFound. Restarting one past
                     ' it keeps the same subdevice from being added twice. The first nonzero return
                     ' ends the search for this device.
-                    idxSubdev = totalSubdev + 1
+                    idxSubdev = idxFound + 1
                 Else
                     Exit Sub
                 End If
@@ -187,10 +187,10 @@ Public Class frmMain
 
     Private Function GetDevicePlugged(ByVal idxDevice As Integer, ByRef plugged As Integer) As Integer
         Dim err As Integer
-        Dim productId As Integer, serialNo As Integer, vendorId As Integer
-        Dim busType As Integer, busNo As Integer, slotNo As Integer
-        Dim devNo As Integer
-        err = meIDS.meQueryInfoDevice(idxDevice, productId, serialNo, vendorId, busType, busNo, slotNo, devNo, plugged)
+        Dim vendorId As Integer, deviceId As Integer, serialNo As Integer
+        Dim busType As Integer, busNo As Integer, devNo As Integer
+        Dim funcNo As Integer
+        err = meIDS.meQueryInfoDevice(idxDevice, vendorId, deviceId, serialNo, busType, busNo, devNo, funcNo, plugged)
         Return err
     End Function
 
@@ -430,8 +430,8 @@ Public Class frmMain
 
     Private Function ConvertTimeToTicks(ByVal foSubdevice As FoSubdevice, ByVal timer As Integer, ByRef secondsAchived As Double, ByRef ticks As Integer) As Integer
         Dim err As Integer
-        Dim timerAchieved As Integer
-        err = meIDS.meIOSingleTimeToTicks(foSubdevice.deviceIndex, foSubdevice.subdevIndex, timer, secondsAchived, ticks, timerAchieved, 0)
+        Dim ticksHigh As Integer
+        err = meIDS.meIOSingleTimeToTicks(foSubdevice.deviceIndex, foSubdevice.subdevIndex, timer, secondsAchived, ticks, ticksHigh, 0)
         Return err
     End Function
 
