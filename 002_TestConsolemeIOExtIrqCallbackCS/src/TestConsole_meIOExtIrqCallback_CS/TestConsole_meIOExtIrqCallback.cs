@@ -61,9 +61,9 @@ namespace TestConsole_meIOExtIrqCallback_CS
         {
             // The prolog returns -1 on a library error and 0 when no device is found, so both skip
             // the scan below.
-            int iNumberOfExtIRQDevices = TestConsoleGeneric.TestConsoleMEIDSProlog();
+            int iNumberOfDevices = TestConsoleGeneric.TestConsoleMEIDSProlog();
 
-            if (iNumberOfExtIRQDevices > 0)
+            if (iNumberOfDevices > 0)
             {
                 // Find available Ext IRQ devices and sub-devices
 
@@ -74,7 +74,7 @@ namespace TestConsole_meIOExtIrqCallback_CS
                 // First pass only counts matching sub-devices so the array can be sized. The
                 // second pass must walk the same devices in the same order, or it would index past
                 // the array or leave entries unset.
-                for (int iIndex = 0; iIndex < iNumberOfExtIRQDevices; iIndex++)
+                for (int iIndex = 0; iIndex < iNumberOfDevices; iIndex++)
                 {
                     int iVendorID;
                     int iDeviceID;
@@ -131,7 +131,7 @@ namespace TestConsole_meIOExtIrqCallback_CS
                     // the second pass.
                     iNumberOfExtIRQSubdevices = 0;
 
-                    for (int iIndex = 0; iIndex < iNumberOfExtIRQDevices; iIndex++)
+                    for (int iIndex = 0; iIndex < iNumberOfDevices; iIndex++)
                     {
                         int iVendorID;
                         int iDeviceID;
